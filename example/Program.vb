@@ -1,0 +1,25 @@
+Module Program
+	Sub Main(args As String())
+		' The host's part: the active drawing with table LEITUNG.
+		Dim Table As New Autodesk.Gis.Map.ObjectData.Table
+		Table.FieldDefinitions.Add(("ID", GetType(Integer)))
+		Table.FieldDefinitions.Add(("NAME", GetType(String)))
+		Dim Drawing As New Autodesk.Gis.Map.Project.ProjectModel
+		Drawing.Tables.Add("LEITUNG", Table)
+		Autodesk.Gis.Map.HostMapApplicationServices.Application.ActiveProject = Drawing
+
+		Dim Values As New Dictionary(Of String, String)
+		For Each nameValue In args.Skip(1)
+			Values.Add(nameValue.Split("="c)(0), nameValue.Split("="c)(1))
+		Next
+		Dim MapProj As Object = TORTERIO.HMap.HMapDwgConvert_Map3D.getActiveProject()
+		Dim TrAct As New Autodesk.AutoCAD.DatabaseServices.Transaction
+		For i = 1 To 2
+			Console.WriteLine(TORTERIO.HMap.HMapDwgConvert_Map3D.convertItem_SetObjectData(MapProj, TrAct, TrAct.Add(New Autodesk.AutoCAD.DatabaseServices.DBObject), args(0), Values))
+		Next
+		For Each r In Table.Records
+			Console.WriteLine("&h" & Hex(r.Obj.ObjectId.Handle.Value) & ": " & String.Join(", ", Table.FieldDefinitions.Select(Function(f, i) f.Name & "=" & r.Record(i).Value)))
+		Next
+		Console.WriteLine(TORTERIO.HMap.HMapDwgConvert_Map3D.releaseActiveProject(MapProj))
+	End Sub
+End Module
