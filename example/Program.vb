@@ -10,7 +10,8 @@ Module Program
 
 		Dim Values As New Dictionary(Of String, String)
 		For Each nameValue In args.Skip(1)
-			Values.Add(nameValue.Split("="c)(0), nameValue.Split("="c)(1))
+			Dim pair = nameValue.Split("="c)
+			Values.Add(pair(0), pair(1))
 		Next
 		Dim MapProj As Object = TORTERIO.HMap.HMapDwgConvert_Map3D.getActiveProject()
 		Dim TrAct As New Autodesk.AutoCAD.DatabaseServices.Transaction
