@@ -1,6 +1,5 @@
 Module Program
 	Sub Main(args As String())
-		' The host's part: the active drawing with table LEITUNG.
 		Dim Table As New Autodesk.Gis.Map.ObjectData.Table
 		Table.FieldDefinitions.Add(("ID", GetType(Integer)))
 		Table.FieldDefinitions.Add(("NAME", GetType(String)))

@@ -55,9 +55,9 @@ Public Class HMapDwgConvert_Map3D
 										TORTERIOTools.TORTERIOMessaging.MessageAdd("Fehler in der Objektdaten-Übertragung (Handle: '&h" & Hex(ObjID.Handle.Value) & "'), angegebenes Tabellen-Field '" & FieldName & "' existiert nicht!", "TORTERIO.HMap.HMapDwgConvert_Map3D.convertItem_SetObjectData", Nothing, TORTERIOTools.TORTERIOMessaging.MsgTypes.Unknown, False, Nothing)
 									End If
 								Catch ex As Exception
-									' A failing field assignment is swallowed so the remaining
+									' A failing field assignment is logged, and the remaining
 									' fields and the record itself are still written.
-									Debug.Print("")
+									TORTERIOTools.TORTERIOMessaging.MessageAdd("Fehler in der Objektdaten-Übertragung (Handle: '&h" & Hex(ObjID.Handle.Value) & "'), Tabellen-Field '" & nameValue.Key & "'", "TORTERIO.HMap.HMapDwgConvert_Map3D.convertItem_SetObjectData", ex, TORTERIOTools.TORTERIOMessaging.MsgTypes.Unknown, False, Nothing)
 								End Try
 							Next
 							' The object is opened ForWrite inside TrAct, so the record only

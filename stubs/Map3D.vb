@@ -1,4 +1,4 @@
-' Stand-in for AutoCAD Map 3D's managed API, a CAD system these machines lack: a plain in-memory drawing with only the members the code calls.
+' Stand-in for AutoCAD Map 3D, missing here: a plain in-memory drawing.
 Namespace Global.Autodesk
 	Namespace AutoCAD.DatabaseServices
 		Public Enum OpenMode

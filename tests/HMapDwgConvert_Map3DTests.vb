@@ -40,10 +40,10 @@ Public Class HMapDwgConvert_Map3DTests
 	End Sub
 
 	<Fact>
-	Public Sub convertItem_SetObjectData_LogsUnknownFieldsAndSkipsBadValues()
+	Public Sub convertItem_SetObjectData_LogsUnknownFieldsAndBadValues()
 		Assert.True(SetData(TrAct.Add(New DBObject), "LEITUNG", "FOO", "1", "ID", "x", "NAME", "Ring"))
 		Assert.Equal({Nothing, "Ring"}, Table.Records.Single().Record.Select(Function(v) v.Value))
-		Assert.Contains("'FOO' existiert nicht", Assert.Single(Messages()))
+		Assert.Collection(Messages(), Sub(m) Assert.Contains("'FOO' existiert nicht", m), Sub(m) Assert.Contains("Field 'ID'", m))
 	End Sub
 
 	<Fact>
