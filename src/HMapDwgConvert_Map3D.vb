@@ -33,7 +33,7 @@ Public Class HMapDwgConvert_Map3D
 
 		' Created once and shared across all calls; the shown code never clears it, and names are
 		' stored in upper case, so the skip check ignores case.
-		if (ODTableNamesFailed is Nothing) Then ODTableNamesFailed = New Microsoft.VisualBasic.Collection()
+		If ODTableNamesFailed Is Nothing Then ODTableNamesFailed = New Microsoft.VisualBasic.Collection()
 
 		'wenn die Tabelle schon mal fehlerte ingnorieren
 		If ODTableNamesFailed.Contains(OdTableName.ToUpper) Then
