@@ -31,8 +31,8 @@ Public Class HMapDwgConvert_Map3D
 	Public Shared Function convertItem_SetObjectData(ByRef MapProj As Object, ByRef TrAct As Autodesk.AutoCAD.DatabaseServices.Transaction, ByRef ObjID As Autodesk.AutoCAD.DatabaseServices.ObjectId, ByVal OdTableName As String, ByVal Values As Dictionary(Of String, String)) As Boolean
 		Dim ret As Boolean = False
 
-		' Created once and shared across all calls; the shown code never clears it, and names are
-		' stored in upper case, so the skip check ignores case.
+		' Created once, shared across all calls and never cleared; names are stored in upper case,
+		' so the skip check ignores case.
 		If ODTableNamesFailed Is Nothing Then ODTableNamesFailed = New Microsoft.VisualBasic.Collection()
 
 		'wenn die Tabelle schon mal fehlerte ingnorieren
